@@ -843,7 +843,8 @@ Public Class ExonViewer
     End Sub
 
     Private Sub ExonViewer_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
-        Call DrawExons()
+        ' Load finds the exons; a Resize before that has nothing to draw yet.
+        If strExon <> "" Then Call DrawExons()
     End Sub
 
     Private Sub PictureBox1_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseUp

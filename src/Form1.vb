@@ -280,7 +280,7 @@ Partial Public Class Form1
         End While
 
         DisplayBuffer &= "          " & i.ToString.PadRight(10, " "c) : i += ARRAY_SIZE
-        DisplayBuffer &= i.ToString.PadLeft(ARRAY_SIZE - 10, " "c) & vbCrLf
+        DisplayBuffer &= (i - 1).ToString.PadLeft(ARRAY_SIZE - 10, " "c) & vbCrLf
 
         For DisplayIndex = 0 To TempBuff.GetUpperBound(0)
             If Not TempBuff(DisplayIndex).Replace(",", " ").Trim = "" Then
@@ -386,6 +386,19 @@ Partial Public Class Form1
         ' Shown modally. It receives the mRNA from the last scan or inversion, the genomic DNA,
         ' the aligned protein line and the ORF limits.
         Dim frm As New ExonViewer(screen, thisGene, thisAA, orfLimits) : frm.ShowDialog()
+    End Sub
+    Private Sub miAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miAbout.Click
+        MsgBox(Me.Text, MsgBoxStyle.Information, "About")
+    End Sub
+    Private Sub miInstructions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miInstructions.Click
+        Dim em As New ViewText
+        em.TextData("1. Paste the mRNA into its box, or use Import > mRNA sequence." & vbCrLf & _
+            "2. Press ORF, choose a reading frame and press View for its translation." & vbCrLf & _
+            "3. Paste the genomic DNA into its box, or use Import > Genomic sequence." & vbCrLf & _
+            "4. Press Find for the Exon Viewer. Its View shows the alignment, and a" & vbCrLf & _
+            "   right click on the picture saves it." & vbCrLf & _
+            "Invert gives the other strand of either sequence; Clear starts again.")
+        em.Show()
     End Sub
     Private Sub mimRNA_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mimRNA.Click
         ' The ORF list is cleared because its positions refer to the strand before inversion.

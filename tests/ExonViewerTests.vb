@@ -131,7 +131,7 @@ Public Class ExonViewerTests
     Public Sub QuitClosesTheViewerAndResizingRedraws()
         Dim g As New Gene
         Enter(g.mRNA, g.Genomic)
-        Dim before, after As Image
+        Dim before As Image = Nothing, after As Image = Nothing
         Dim viewer As ExonViewer = Find(Sub(v)
                                             before = v.PictureBox1.Image
                                             v.Width += 100

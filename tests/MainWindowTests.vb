@@ -84,25 +84,29 @@ Public Class MainWindowTests
         Next
     End Sub
 
+    ''' <summary>Chooses a new text file with this text in the dialog that the menu item opens; Nothing cancels.</summary>
+    Private Sub Import(ByVal item As MenuItem, ByVal title As String, ByVal text As String)
+        Dim path As String = Nothing
+        If text IsNot Nothing Then
+            path = IO.Path.ChangeExtension(IO.Path.GetTempFileName, ".txt")
+            File.WriteAllText(path, text)
+        End If
+        OnShown(title, Sub(d) Choose(d, path))
+        item.PerformClick()
+    End Sub
+
     <Fact>
     Public Sub ImportFillsTheMrnaBoxWithTheLettersOfTheFileAndCancelKeepsIt()
-        Dim path As String = IO.Path.ChangeExtension(IO.Path.GetTempFileName, ".txt")
-        File.WriteAllText(path, "    1 acgtacgtac gtacg" & vbLf & "   16 ttaa" & vbCrLf)
-        OnShown("Select mRNA sequence", Sub(d) Choose(d, path))
-        Main.mimRNASequence.PerformClick()
+        Import(Main.mimRNASequence, "Select mRNA sequence", "    1 acgtacgtac gtacg" & vbLf & "   16 ttaa" & vbCrLf)
         Assert.Equal("acgtacgtacgtacgttaa", Main.txtcDNA.Text)
-        OnShown("Select mRNA sequence", Sub(d) Choose(d, Nothing))
-        Main.mimRNASequence.PerformClick()
+        Import(Main.mimRNASequence, "Select mRNA sequence", Nothing)
         Assert.Equal("acgtacgtacgtacgttaa", Main.txtcDNA.Text)
         Assert.Equal(2, Titles().Where(Function(t) t = "Select mRNA sequence").Count)
     End Sub
 
     <Fact>
     Public Sub ImportFillsTheGenomicBox()
-        Dim path As String = IO.Path.ChangeExtension(IO.Path.GetTempFileName, ".txt")
-        File.WriteAllText(path, "1 GGATCC" & vbLf & "7 aat" & vbLf)
-        OnShown("Select genomic sequence", Sub(d) Choose(d, path))
-        Main.miGenomicSequence.PerformClick()
+        Import(Main.miGenomicSequence, "Select genomic sequence", "1 GGATCC" & vbLf & "7 aat" & vbLf)
         Assert.Equal("GGATCCaat", Main.txtGene.Text)
     End Sub
 

@@ -392,6 +392,7 @@ Partial Public Class Form1
     End Sub
     Private Sub miInstructions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miInstructions.Click
         Dim em As New ViewText
+        em.Text = "Instructions"
         em.TextData("1. Paste the mRNA into its box, or use Import > mRNA sequence." & vbCrLf & _
             "2. Press ORF, choose a reading frame and press View for its translation." & vbCrLf & _
             "3. Paste the genomic DNA into its box, or use Import > Genomic sequence." & vbCrLf & _

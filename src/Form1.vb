@@ -27,7 +27,7 @@ Partial Public Class Form1
     ''' thisGene is the cleaned genomic DNA. thisAA is the protein line aligned under the mRNA and
     ''' padded to its length.
     ''' </summary>
-    Dim thisGene, thisAA As String
+    Dim thisGene As String = "", thisAA As String
 #End Region
 
     '----------------------------------------------------------------------------------

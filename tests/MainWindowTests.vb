@@ -122,6 +122,8 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub InvertGivesTheGenomicReverseComplement()
+        Main.miGenomicDNA.PerformClick()
+        Assert.Equal("", Main.txtGene.Text)
         Main.txtGene.Text = "AAC gtr"
         Main.miGenomicDNA.PerformClick()
         Assert.Equal("yacgtt", Main.txtGene.Text)

@@ -306,6 +306,7 @@ Public Class ExonViewer
 
         For intk = 0 To chkSpaces.Count - 1
             Point1 = chkSpaces.Item(intk.ToString)
+            Point2 = Point1 ' A gap whose window is not scored is not shifted.
             If Point1.X > 10 And Point1.Y < strFirst.Length - 11 Then
                 Max = 0
                 Point2.X = Point1.X
@@ -668,9 +669,10 @@ Public Class ExonViewer
             ' The triple (1,1,1) adds no entry and only sets the previous-exon state. SortOut
             ' relies on this to clear the state left over from Find.
             If lngSplice <> 1 Or lngExonStart <> 1 Or lngExonLen <> 1 Then
-                ' A new entry starts only when this exon begins at least 30 genomic bases after
-                ' the previous one ends. Closer hits are folded into the same entry.
-                If (lngPrevExonStart + lngPrevExonLen) <= (lngExonStart - 30) And Not blnLast Then
+                ' The first exon starts an entry. A new entry starts only when this exon begins at
+                ' least 30 genomic bases after the previous one ends. Closer hits are folded into
+                ' the same entry.
+                If (strExon = "" Or (lngPrevExonStart + lngPrevExonLen) <= (lngExonStart - 30)) And Not blnLast Then
                     strExon = strExon & "*" & CStr(lngExonStart) & ":" & CStr(lngExonStart + lngExonLen) & ":" & "MTrue"
                     strSplice = strSplice & ":" & CStr(lngSplice)
                 ElseIf blnLast = True Then
@@ -812,11 +814,15 @@ Public Class ExonViewer
                 grFa.FillPolygon(Brushes.PowderBlue, myData)
                 grFa.DrawPolygon(Pens.Black, myData)
 
+                If PictureBox1.Image IsNot Nothing Then PictureBox1.Image.Dispose()
                 PictureBox1.Image = Bmp
                 Return True
             End If
         Catch ex As Exception
             Return False
+        Finally
+            grFa.Dispose()
+            If PictureBox1.Image IsNot Bmp Then Bmp.Dispose()
         End Try
     End Function
 
@@ -856,8 +862,9 @@ Public Class ExonViewer
                 Exit Sub
             Else
                 Try
-                    PictureBox1.Image.Save(strName)
+                    PictureBox1.Image.Save(strName, ImageFormat.Bmp)
                 Catch ex As Exception
+                    MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                 End Try
 
             End If

@@ -38,11 +38,13 @@ Partial Public Class Form1
     '(iii) put these options into a combobox
     '----------------------------------------------------------------------------------
     Private Sub btnAnnotateOrf_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAnnotateOrf.Click
-        ' The cleaned text is written back so the listed positions match the text box, which
-        ' btnView_Click reads again.
+        ' The cleaned text is written back so the listed positions match the text box.
+        ' btnView_Click reads screen, so they still fit after the box is edited.
         screen = CleanUp(txtcDNA.Text).ToLower
         txtcDNA.Text = screen
         If screen.Length = 0 Then Return
+        ' The ORF that View chose and translated belongs to the last scan.
+        thisAA = "" : orfLimits = New Point
         Dim OrfTranslation() As String = {"", "", ""}, StopPosition() As String = {"", "", ""}
         Dim Orf() As String = {"1st", "2nd", "3rd"}, stop_codon() As String = {"taa", "tag", "tga"}
         Dim ATG As Regex, mc As MatchCollection, m As Match
@@ -223,7 +225,7 @@ Partial Public Class Form1
         orfPositions = thisorf.Split(vbTab)
         OrfLength = orfPositions(0).Replace("bps", "")
         ThisEx = orfPositions(1).Substring(1)
-        tempSequence = txtcDNA.Text.ToLower()
+        tempSequence = screen
         ' Takes the ORF plus its stop codon. For "93bps" starting at 11 this is Substring(10, 96),
         ' indices 10 to 105.
         CodingRegion = tempSequence.Substring(CType(ThisEx, Integer) - 1, CType(OrfLength, Integer) + 3)
@@ -510,6 +512,7 @@ Partial Public Class Form1
             txtcDNA.Text = builder.ToString
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
 
         Finally
             Try
@@ -535,6 +538,7 @@ Partial Public Class Form1
             ignore = True
             txtGene.Text = builder.ToString : thisGene = builder.ToString
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
 
         Finally
             ignore = False
@@ -567,14 +571,15 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' btnFind is enabled only when both text boxes hold text and the ORF list has items.
+    ''' btnFind is enabled only when both text boxes hold text and ORFs are listed, which is when
+    ''' btnView is enabled.
     ''' </summary>
     Private Sub buttons()
         If txtcDNA.Text = "" Then
             btnFind.Enabled = False
         ElseIf txtGene.Text = "" Then
             btnFind.Enabled = False
-        ElseIf lsbOrfs.Items.Count = 0 Then
+        ElseIf lsbOrfs.Items.Count = 0 Or Not btnView.Enabled Then
             btnFind.Enabled = False
         Else
             btnFind.Enabled = True

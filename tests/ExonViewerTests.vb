@@ -49,6 +49,12 @@ Public Class ExonViewerTests
         Assert.Equal(Color.White.ToArgb, ColourAt(bmp, g.Starts(1) - 150, g.Genomic.Length, bmp.Height - 22))
         Assert.Equal(Color.PaleGreen.ToArgb, ColourAt(bmp, 170, g.mRNA.Length, 15))
         Assert.Equal(Color.White.ToArgb, ColourAt(bmp, 5, g.mRNA.Length, 15))
+        ' The first exon 11 bases into the genomic DNA.
+        Main.txtGene.Text = g.Genomic.Substring(70)
+        Assert.Equal(3, ExonsOnTheGenomicLine(Picture(Find())))
+        ' A new scan, and no View for it: no ORF box.
+        Enter("ccc" & g.mRNA, g.Genomic)
+        Assert.Equal(Color.White.ToArgb, ColourAt(Picture(Find()), 170, g.mRNA.Length, 15))
     End Sub
 
     <Fact>
@@ -131,14 +137,15 @@ Public Class ExonViewerTests
     Public Sub QuitClosesTheViewerAndResizingRedraws()
         Dim g As New Gene
         Enter(g.mRNA, g.Genomic)
-        Dim before As Image = Nothing, after As Image = Nothing
+        Dim before As Image = Nothing, after As Image = Nothing, width As Integer
         Dim viewer As ExonViewer = Find(Sub(v)
                                             before = v.PictureBox1.Image
+                                            width = before.Width
                                             v.Width += 100
                                             after = v.PictureBox1.Image
                                         End Sub)
         Assert.NotSame(before, after)
-        Assert.Equal(before.Width + 100, after.Width)
+        Assert.Equal(width + 100, after.Width)
         Assert.Equal(DialogResult.Cancel, viewer.DialogResult)
         Assert.False(viewer.Visible)
     End Sub

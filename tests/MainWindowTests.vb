@@ -71,6 +71,10 @@ Public Class MainWindowTests
         Assert.StartsWith(Space(12) & "M  A  A  ", lines(2))
         Assert.Contains(Space(10) & "121" & Space(7) & "180".PadLeft(50), lines)
         Assert.Contains(Space(10) & "181" & Space(7) & "240".PadLeft(50), lines)
+        ' An edit after the scan: View still shows the scanned sequence.
+        Main.txtcDNA.Text = "acgt"
+        Main.btnView.PerformClick()
+        Assert.StartsWith(Space(10) & "ccATGGCC", LastText()(1))
     End Sub
 
     <Fact>
@@ -145,6 +149,9 @@ Public Class MainWindowTests
         Dim g As New Gene
         Main.txtGene.Text = g.Genomic
         Assert.False(Main.btnFind.Enabled)
+        Enter("acgt", "")
+        Main.txtGene.Text = g.Genomic
+        Assert.False(Main.btnFind.Enabled, "no orf found")
         Enter(g.mRNA, "")
         Assert.False(Main.btnFind.Enabled)
         Main.txtGene.Text = g.Genomic

@@ -1,5 +1,4 @@
 Imports System.Text.RegularExpressions
-Imports Lanbetia
 Imports System.Text
 Partial Public Class Form1
 

@@ -304,7 +304,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Function Translate(ByVal Codon As String) As String
         Codon = Codon.ToLower()
-        Dim seconddigit, thirddigit As String, firstdigit As String = Codon.Substring(0, 1)
+        Dim seconddigit As String, firstdigit As String = Codon.Substring(0, 1)
 
         Select Case firstdigit
             Case "a"
@@ -329,9 +329,8 @@ Partial Public Class Form1
 
                 End Select
             Case "c"
-                thirddigit = Codon.Substring(1, 1)
-                ' Branches on the second base, as in the "a" and "g" cases.
-                Select Case thirddigit
+                seconddigit = Codon.Substring(1, 1)
+                Select Case seconddigit
                     Case "a"
                         If Codon = "caa" Or Codon = "cag" Or Codon = "car" Then Return "Q  "
                         If Codon = "cac" Or Codon = "cat" Or Codon = "cay" Then Return "H  "
@@ -356,8 +355,8 @@ Partial Public Class Form1
                         Return "V  "
                 End Select
             Case "t"
-                thirddigit = Codon.Substring(1, 1)
-                Select Case thirddigit
+                seconddigit = Codon.Substring(1, 1)
+                Select Case seconddigit
                     Case "a"
                         If Codon = "tac" Or Codon = "tat" Or Codon = "tay" Then Return "Y  "
                         If Codon = "taa" Or Codon = "tag" Or Codon = "tar" Then Return "*  "

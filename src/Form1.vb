@@ -44,15 +44,15 @@ Partial Public Class Form1
         If screen.Length = 0 Then Return
         ' The ORF that View chose and translated belongs to the last scan.
         thisAA = "" : orfLimits = New Point
-        Dim OrfTranslation() As String = {"", "", ""}, StopPosition() As String = {"", "", ""}
-        Dim Orf() As String = {"1st", "2nd", "3rd"}, stop_codon() As String = {"taa", "tag", "tga"}
-        Dim ATG As Regex, mc As MatchCollection, m As Match
+        Dim AtgPosition() As String = {"", "", ""}, StopPosition() As String = {"", "", ""}
+        Dim Frame() As String = {"1st", "2nd", "3rd"}, stop_codon() As String = {"taa", "tag", "tga"}
+        Dim CodonPattern As Regex, mc As MatchCollection, m As Match
         Dim gc As GroupCollection
         Dim i, j, col, row As Integer
-        ATG = New Regex("ATG", RegexOptions.IgnoreCase)
+        CodonPattern = New Regex("ATG", RegexOptions.IgnoreCase)
         ' Matches do not overlap. That loses nothing here because none of these codons can overlap
         ' itself.
-        mc = ATG.Matches(screen)
+        mc = CodonPattern.Matches(screen)
         '----------------------------------------------------------------------------------
         ' Scan the sequence for all instances of methionine (ATG codon) and store the 
         ' positions per reading frame.
@@ -69,11 +69,11 @@ Partial Public Class Form1
                     ' Case -1 holds positions with index mod 3 = 2.
                     Select Case Math.IEEERemainder(j, 3)
                         Case 0
-                            OrfTranslation(0) &= ":" & j.ToString
+                            AtgPosition(0) &= ":" & j.ToString
                         Case 1
-                            OrfTranslation(1) &= ":" & j.ToString
+                            AtgPosition(1) &= ":" & j.ToString
                         Case -1
-                            OrfTranslation(2) &= ":" & j.ToString
+                            AtgPosition(2) &= ":" & j.ToString
                     End Select
                 Next
             Next
@@ -82,8 +82,8 @@ Partial Public Class Form1
         ' Scan the sequence for stop codons and store the positions per reading frame
         '----------------------------------------------------------------------------------
         For row = 0 To 2
-            ATG = New Regex(stop_codon(row), RegexOptions.IgnoreCase)
-            mc = ATG.Matches(screen)
+            CodonPattern = New Regex(stop_codon(row), RegexOptions.IgnoreCase)
+            mc = CodonPattern.Matches(screen)
             If (mc.Count > 0) Then
                 For Each m In mc
                     gc = m.Groups
@@ -105,31 +105,28 @@ Partial Public Class Form1
         ' Walk through the position lists to calculate start and end positions for which 
         ' an ORF exists.
         '----------------------------------------------------------------------------------
-        Dim tmp As String
         Dim Orf_list As New Collection
 
         For row = 0 To 2
             ' A frame with no ATG or no stop codon yields nothing. An ATG with no in-frame stop
             ' after it is never listed.
-            If Not (StopPosition(row).Length = 0 Or OrfTranslation(row).Length = 0) Then
-                tmp = OrfTranslation(row).Substring(1)
-                Dim tmp1() As String = tmp.Split(":")
-                Dim prevPositions(tmp1.Length - 1) As Integer
-                For col = 0 To prevPositions.GetUpperBound(0)
-                    prevPositions(col) = CType(tmp1(col), Integer)
+            If Not (StopPosition(row).Length = 0 Or AtgPosition(row).Length = 0) Then
+                Dim tmp1() As String = AtgPosition(row).Substring(1).Split(":")
+                Dim atgPositions(tmp1.Length - 1) As Integer
+                For col = 0 To atgPositions.GetUpperBound(0)
+                    atgPositions(col) = CType(tmp1(col), Integer)
                 Next
-                Array.Sort(prevPositions)
+                Array.Sort(atgPositions)
 
-                tmp = StopPosition(row).Substring(1)
-                Dim tmp2() As String = tmp.Split(":")
-                Dim mutzPositions(tmp2.Length - 1) As Integer
+                Dim tmp2() As String = StopPosition(row).Substring(1).Split(":")
+                Dim stopPositions(tmp2.Length - 1) As Integer
 
-                For col = 0 To mutzPositions.GetUpperBound(0)
-                    mutzPositions(col) = CType(tmp2(col), Integer)
+                For col = 0 To stopPositions.GetUpperBound(0)
+                    stopPositions(col) = CType(tmp2(col), Integer)
                 Next
                 ' Positions from the three stop codons are appended one codon after another, so
                 ' they must be sorted before the walk.
-                Array.Sort(mutzPositions)
+                Array.Sort(stopPositions)
 
                 i = 0
                 j = 0
@@ -138,26 +135,26 @@ Partial Public Class Form1
                     ' paired only with the earliest ATG before it, giving the longest ORF that
                     ' ends at that stop. Both lie in the same frame, so the length is a multiple
                     ' of 3.
-                    If mutzPositions(i) > prevPositions(j) Then
+                    If stopPositions(i) > atgPositions(j) Then
                         ' The length runs from the A of ATG to the first base of the stop codon,
                         ' so the stop codon is excluded. 90 bases is 30 codons.
-                        If mutzPositions(i) - prevPositions(j) >= 90 Then
+                        If stopPositions(i) - atgPositions(j) >= 90 Then
                             ' The item text is parsed later. btnView_Click splits it on tabs and
                             ' reads the length before "bps" and the start after "(". TwoDSort
                             ' reads the digits before the first "b". Changing this layout breaks
                             ' both. Example: start index 10 and stop index 103 give "93bps (11 to
                             ' 104) 2nd frame", joined by tabs.
-                            Orf_list.Add((mutzPositions(i) - prevPositions(j)).ToString & "bps" & vbTab & "(" & (prevPositions(j) + 1).ToString & vbTab & "to" & vbTab & (mutzPositions(i) + 1).ToString & ")" & vbTab & Orf(row) & " frame")
+                            Orf_list.Add((stopPositions(i) - atgPositions(j)).ToString & "bps" & vbTab & "(" & (atgPositions(j) + 1).ToString & vbTab & "to" & vbTab & (stopPositions(i) + 1).ToString & ")" & vbTab & Frame(row) & " frame")
                         End If
                         ' Skip every ATG upstream of this stop so the next ORF starts after it.
                         ' When all ATGs are used up, j passes the bound and the outer loop ends.
                         Do
-                            If prevPositions(j) > mutzPositions(i) Then Exit Do
+                            If atgPositions(j) > stopPositions(i) Then Exit Do
                             j += 1
-                        Loop While j <= prevPositions.GetUpperBound(0)
+                        Loop While j <= atgPositions.GetUpperBound(0)
                     End If
                     i += 1
-                Loop Until i > mutzPositions.GetUpperBound(0) Or j > prevPositions.GetUpperBound(0)
+                Loop Until i > stopPositions.GetUpperBound(0) Or j > atgPositions.GetUpperBound(0)
             End If
         Next
         '----------------------------------------------------------------------------------
@@ -192,15 +189,13 @@ Partial Public Class Form1
     ''' than a, c, g and t stay. An empty string returns empty.
     ''' </summary>
     Public Function CleanUp(ByVal Formatted As String) As String
-        Dim CodeArray As Char() = Formatted.ToCharArray(), i As Integer = 0
+        Dim CodeArray As Char() = Formatted.ToCharArray(), i As Integer
         For i = 0 To CodeArray.GetUpperBound(0)
             If Not Char.IsLetter(CodeArray(i)) Then
                 CodeArray(i) = " "c
             End If
         Next
-        Dim tmp As String() = {New String(CodeArray)}
-        Dim NewSeq As String = tmp(0)
-        Return NewSeq.Replace(" ", "")
+        Return New String(CodeArray).Replace(" ", "")
     End Function
 
 #Region "Coding Region Viewer"
@@ -218,19 +213,19 @@ Partial Public Class Form1
         '----------------------------------------------------------------------------------
         Dim ARRAY_SIZE As Integer = 60
         Dim ThisAminoAcid As New System.Text.StringBuilder, tempSequence, CodingRegion As String, TempBuff(1) As String, DisplayBuffer, DisplayBufferMargin As String
-        Dim thisorf As String = lsbOrfs.Text, orfPositions() As String
-        Dim Length, Position, DisplayIndex, i As Integer, ThisEx, OrfLength As String
+        Dim OrfItem As String = lsbOrfs.Text, orfPositions() As String
+        Dim Length, Position, DisplayIndex, i As Integer, OrfStart, OrfLength As String
 
-        orfPositions = thisorf.Split(vbTab)
+        orfPositions = OrfItem.Split(vbTab)
         OrfLength = orfPositions(0).Replace("bps", "")
-        ThisEx = orfPositions(1).Substring(1)
+        OrfStart = orfPositions(1).Substring(1)
         tempSequence = screen
         ' Takes the ORF plus its stop codon. For "93bps" starting at 11 this is Substring(10, 96),
         ' indices 10 to 105.
-        CodingRegion = tempSequence.Substring(CType(ThisEx, Integer) - 1, CType(OrfLength, Integer) + 3)
+        CodingRegion = tempSequence.Substring(CType(OrfStart, Integer) - 1, CType(OrfLength, Integer) + 3)
         ' X is the 0-based start and Y is the 1-based start plus the length. For the example above
         ' this gives (10, 104).
-        orfLimits = New Point(CType(ThisEx, Integer) - 1, CType(ThisEx, Integer) + CType(OrfLength, Integer))
+        orfLimits = New Point(CType(OrfStart, Integer) - 1, CType(OrfStart, Integer) + CType(OrfLength, Integer))
         tempSequence = tempSequence.Replace(CodingRegion, CodingRegion.ToUpper())
         '----------------------------------------------------------------------------------
         ' The input text is buffered into an ARRAY_SIZE element long array. 
@@ -251,7 +246,7 @@ Partial Public Class Form1
         ' The protein line is shifted by start - 1 spaces, so each three-character amino acid from
         ' Translate sits under its codon. Padding to the sequence length keeps both buffers
         ' equally long, so the 60-character cuts below stay in range.
-        TempBuff(1) = (Space(CType(ThisEx, Integer) - 1) & ThisAminoAcid.ToString).PadRight(tempSequence.Length, " "c)
+        TempBuff(1) = (Space(CType(OrfStart, Integer) - 1) & ThisAminoAcid.ToString).PadRight(tempSequence.Length, " "c)
         thisAA = TempBuff(1)
 
         DisplayBufferMargin = "          "
@@ -378,7 +373,7 @@ Partial Public Class Form1
 
     End Function
 #Region "maintain items"
-    Private Sub btnFind_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFind.Click
+    Private Sub btnFind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFind.Click
         '----------------------------------------------------------------------------------
         ' Show the exon viewer template
         '----------------------------------------------------------------------------------

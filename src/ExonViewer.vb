@@ -141,7 +141,6 @@ Public Class ExonViewer
                 Loop
                 ThisORF = strWork
             End If
-            clsExonFind = Nothing
             clsExonFind = New clsExonFinder(colClsExonStore)
 
             clsExonFind.GenomicLength = Len(ThisGene)
@@ -159,7 +158,6 @@ Public Class ExonViewer
     Private Sub SortOut()
         Dim Exon As clsExonStore
         Dim LessExons As New Collection
-        Dim c As Integer
         Dim d As Integer
 
         For Each Exon In colClsExonStore
@@ -173,19 +171,12 @@ Public Class ExonViewer
         Next Exon
         strExon = ""
         strSplice = ""
-        clsExonFind = Nothing
         clsExonFind = New clsExonFinder(colClsExonStore)
         clsExonFind.GenomicLength = Len(ThisGene)
         clsExonFind.cDNAseq = ThisORF
         ExonSpliceArray(1, 1, 1, False)
         For Each Exon In LessExons
-            If c + 1 = LessExons.Count Then
-                ExonSpliceArray(Exon.StartcDNA, Exon.StartGene, Exon.Length, False)
-            Else
-                ExonSpliceArray(Exon.StartcDNA, Exon.StartGene, Exon.Length, False)
-            End If
-
-            c = c + 1
+            ExonSpliceArray(Exon.StartcDNA, Exon.StartGene, Exon.Length, False)
         Next Exon
         colClsExonStore = LessExons
 
@@ -225,7 +216,6 @@ Public Class ExonViewer
             ElseIf cHomo(intk) <> " "c And chkBoolT = False And chkBool = False Then
                 chkBoolT = True
                 Point1.Y = intk
-                chkBoolT = True
                 If Point1.X > 0 And Point1.Y - Point1.X > 30 Then
                     chkSpaces.Add(Point1, chkSpaces.Count.ToString)
                     Point1 = Nothing
@@ -295,7 +285,6 @@ Public Class ExonViewer
             ElseIf strFirst(intk) <> " "c And chkBoolT = False And chkBool = False Then
                 chkBoolT = True
                 Point1.Y = intk
-                chkBoolT = True
                 If Point1.X > 0 And Point1.Y - Point1.X > 30 Then
                     chkSpaces.Add(Point1, chkSpaces.Count.ToString)
                     Point1 = Nothing
@@ -336,8 +325,6 @@ Public Class ExonViewer
                     End If
 
                 Next
-            ElseIf Point2.X - Point1.X > 0 Then
-                Point2.X = Point2.X
             End If
         Next
         strHomo = New String(strFirst)
@@ -609,7 +596,6 @@ Public Class ExonViewer
     Private Function Extended(ByRef lnglop As Integer) As Integer
         Dim blncPos As Boolean
         Dim lngPos As Integer
-        Dim blncFound2 As Boolean = True
         Dim blncAttempt As Boolean
         Dim lngLength As Integer = 10
         Dim lngPos2 As Integer
@@ -631,7 +617,7 @@ Public Class ExonViewer
                 lngLength = lngLength + 20
                 blncAttempt = True
             Else
-                If lngPos <> 0 And blncPos = blncFound2 Then
+                If lngPos <> 0 And blncPos Then
                     blncAttempt = False
                     blncPos = False
                     lngPos2 = lngPos
@@ -695,18 +681,17 @@ Public Class ExonViewer
 
     Private Sub ExonFinder()
         Dim lngPos As Integer
-        Dim blnFound2 As Boolean = True
         Dim lngLop As Integer = 1
 
         ' Seeds are 15 bases long. The scan stops when a seed would start within 15 bases of the
         ' end, or once Extended has reached the cDNA end.
-        Do While lngLop < Len(ThisORF) - 15 Or blncDNA = blnFound2
+        Do While lngLop < Len(ThisORF) - 15 Or blncDNA
             lngPos = InStr(1, ThisGene, Mid(ThisORF, lngLop, 15), CompareMethod.Text)
             If lngPos = 0 Then
                 lngLop = lngLop + 1
             Else
                 lngLop = Extended(lngLop)
-                If blncDNA = blnFound2 Then Exit Do
+                If blncDNA Then Exit Do
             End If
         Loop
 
@@ -775,7 +760,6 @@ Public Class ExonViewer
                     data2 = outstring.Split(":"c)
                     If CInt(data2(1)) - CInt(data2(0)) < 0 Then
                         MsgBox("Sequences from around " & BeforeSpliceNo.ToString & "bp in the cDNA sequence seem to align in the wrong order compared to the remaining sequence.", MsgBoxStyle.Information, "Exon alignment error")
-                        BeforeSpliceNo = BeforeSpliceNo + 0
                     Else
                         BeforeSpliceNo = BeforeSpliceNo + (CInt(data2(1)) - CInt(data2(0)))
                     End If
@@ -837,8 +821,6 @@ Public Class ExonViewer
         Catch ex As Exception
 
         End Try
-
-        Exit Sub
 
     End Sub
 

@@ -621,7 +621,7 @@ Public Class ExonViewer
                     blncAttempt = False
                     blncPos = False
                     lngPos2 = lngPos
-                    clsExonFind.ExonDrawClass(lnglop, lngPos2, lngLength)
+                    clsExonFind.StoreExon(lnglop, lngPos2, lngLength)
                     ExonSpliceArray(lnglop, lngPos2, lngLength)
                     Extended = lnglop + lngLength
                     Exit Function
@@ -639,7 +639,7 @@ Public Class ExonViewer
         Loop
 
         lngPos2 = lngPos
-        clsExonFind.ExonDrawClass(lnglop, lngPos2, lngLength) 'Call up the class to determine the differences
+        clsExonFind.StoreExon(lnglop, lngPos2, lngLength) 'Call up the class to determine the differences
         ExonSpliceArray(lnglop, lngPos2, lngLength)
         blncDNA = True
         Extended = lnglop + lngLength
@@ -735,13 +735,13 @@ Public Class ExonViewer
                 lngCDNALen = ThisORF.Length
 
                 'gets the multiplier for the position in the gene
-                Dim IntTemp As Single = CSng((PicWidth - 40) / lngGenLen)
-                Dim IntTemp2 As Single = CSng((PicWidth - 40) / lngCDNALen)
+                Dim GeneScale As Single = CSng((PicWidth - 40) / lngGenLen)
+                Dim cDNAScale As Single = CSng((PicWidth - 40) / lngCDNALen)
 
                 'Draws the bounds of the primary Frame from which the majority of exons are found
                 If pOrflimits.X <> 0 Or pOrflimits.Y <> 0 Then
-                    grFa.FillRectangle(Brushes.PaleGreen, 20 + (pOrflimits.X * IntTemp2), 10, (pOrflimits.Y - pOrflimits.X) * IntTemp2, 10)
-                    grFa.DrawRectangle(Pens.Black, 20 + (pOrflimits.X * IntTemp2), 10, (pOrflimits.Y - pOrflimits.X) * IntTemp2, 10)
+                    grFa.FillRectangle(Brushes.PaleGreen, 20 + (pOrflimits.X * cDNAScale), 10, (pOrflimits.Y - pOrflimits.X) * cDNAScale, 10)
+                    grFa.DrawRectangle(Pens.Black, 20 + (pOrflimits.X * cDNAScale), 10, (pOrflimits.Y - pOrflimits.X) * cDNAScale, 10)
                 End If
 
                 Dim lstring As String = strSplice.Substring(1)
@@ -754,7 +754,7 @@ Public Class ExonViewer
                 SpliceData = lstring.Split(":"c)
                 Dim Beforesplice As String = SpliceData(0)
                 BeforeSpliceNo = SpliceData(0)
-                Dim integeriary As Integer
+                Dim ExonIndex As Integer
                 'If the positions in the cDNA sequence and Genomic sequence match then the two sequences line up perfectly.
                 For Each outstring In data
                     data2 = outstring.Split(":"c)
@@ -770,30 +770,30 @@ Public Class ExonViewer
                 'Draws the base line
                 grFa.DrawLine(Pens.Black, 20, 20, PicWidth - 20, 20)
                 grFa.DrawLine(Pens.Black, 20, PicHeight - 20, PicWidth - 20, PicHeight - 20)
-                data2 = data(integeriary).Split(":"c)
+                data2 = data(ExonIndex).Split(":"c)
 
                 'Draws the trapeziums
                 Dim myData(3) As Point
 
                 ' Corners are 3 top-left, 0 top-right, 1 bottom-right and 2 bottom-left. Each new
                 ' trapezium reuses the previous top-right as its top-left.
-                myData(3) = New Point((20 + (CInt(SpliceData(SplicePosition)) * IntTemp2)), 20)
-                myData(2) = New Point((20 + (CInt(data2(0)) * IntTemp)), PicHeight - 20)
+                myData(3) = New Point((20 + (CInt(SpliceData(SplicePosition)) * cDNAScale)), 20)
+                myData(2) = New Point((20 + (CInt(data2(0)) * GeneScale)), PicHeight - 20)
                 ' Draws every exon but the last, which is closed after the loop.
                 Do While SplicePosition < SpliceData.GetUpperBound(0) - 1
                     SplicePosition += 1
-                    myData(1) = New Point((20 + (CInt(data2(1)) * IntTemp)), PicHeight - 20)
-                    myData(0) = New Point((20 + (CInt(SpliceData(SplicePosition)) * IntTemp2)), 20)
-                    integeriary += 1
+                    myData(1) = New Point((20 + (CInt(data2(1)) * GeneScale)), PicHeight - 20)
+                    myData(0) = New Point((20 + (CInt(SpliceData(SplicePosition)) * cDNAScale)), 20)
+                    ExonIndex += 1
                     grFa.FillPolygon(Brushes.PowderBlue, myData)
                     grFa.DrawPolygon(Pens.Black, myData)
-                    data2 = data(integeriary).Split(":"c)
-                    myData(2) = New Point((20 + (CInt(data2(0)) * IntTemp)), PicHeight - 20)
+                    data2 = data(ExonIndex).Split(":"c)
+                    myData(2) = New Point((20 + (CInt(data2(0)) * GeneScale)), PicHeight - 20)
                     myData(3) = myData(0)
                 Loop
                 SplicePosition += 1
-                myData(1) = New Point((20 + (CInt(data2(1)) * IntTemp)), PicHeight - 20)
-                myData(0) = New Point((20 + (CInt(SpliceData(SplicePosition)) * IntTemp2)), 20)
+                myData(1) = New Point((20 + (CInt(data2(1)) * GeneScale)), PicHeight - 20)
+                myData(0) = New Point((20 + (CInt(SpliceData(SplicePosition)) * cDNAScale)), 20)
                 grFa.FillPolygon(Brushes.PowderBlue, myData)
                 grFa.DrawPolygon(Pens.Black, myData)
 

@@ -37,7 +37,7 @@ Friend Class clsExonFinder
         colClsExonStore = ExonStore
     End Sub
 
-    Public Sub ExonDrawClass( _
+    Public Sub StoreExon( _
      ByRef ExonStartcDNA As Integer, _
      ByRef ExonStartGene As Integer, _
      ByRef Exonlength As Integer _

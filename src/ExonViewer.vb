@@ -388,11 +388,8 @@ Public Class ExonViewer
         Dim IntJump As Integer = 60
         Dim IntOne As Integer
         Dim lnLeft As String = ""
-        Dim lnStan As String = ""
         Dim lnR As String = ""
         Dim lnChar As String = ""
-        Dim lnChar2 As String = ""
-        Dim lnAAHomo As String = ""
         Dim lnR1 As String = ""
         Dim strHomoAASect As String = ""
         Dim linehomology As String = ""
@@ -412,26 +409,23 @@ Public Class ExonViewer
             'Create a left side string containing the position of the first character on that line 
             lnLeft = Space(12) & Strings.Left(IntOne & Space(30), 30) & Strings.Right(Space(IntJump - 30) & (IntOne + (IntJump - 1)), (IntJump - 30)) & lnCrLf
 
-            lnStan = vbNullString
             lnR = vbNullString
-            strHomo2 = vbNullString
-            lnChar2 = vbNullString
             strHomoAASect = vbNullString
 
             'create a string which references the base and extract the next n longest gene alignment
-            lnR1 = Strings.Left(" #           ", 13)
+            lnR1 = " #           "
             strHomo2 = Mid(strHomo, IntOne, IntJump)
             If Trim(strHomo2) <> vbNullString Then
-                lnR = lnR & lnR1 & lnAAHomo & strHomo2 & lnCrLf
+                lnR = lnR & lnR1 & strHomo2 & lnCrLf
                 If strHomoAA <> vbNullString Then
                     linehomology = Mid(strHomoAA, IntOne, IntJump)
                     If linehomology <> Space(IntJump) Then
-                        strHomoAASect = lnR1 & lnAAHomo & linehomology & lnCrLf
+                        strHomoAASect = lnR1 & linehomology & lnCrLf
                     End If
                 End If
             End If
 
-            lnStanAll.Append((lnLeft & lnChar2 & " ~           " & lnStan & Mid(strConst, IntOne, IntJump) & lnCrLf & lnR & strHomoAASect & lnChar))
+            lnStanAll.Append((lnLeft & " ~           " & Mid(strConst, IntOne, IntJump) & lnCrLf & lnR & strHomoAASect & lnChar))
         Next
 
         strIntrons = FindIntrons(lnStanAll.ToString)
